@@ -22,7 +22,8 @@ Public Class GraphTests
             Assert.Equal(New Size(400, 300), Box.Image.Size)
             Assert.True(Has(Box.BackgroundImage, Color.SaddleBrown, 44, 140))
             Assert.True(Has(Box.Image, Color.White, 20, 270, 8))
-            Assert.False(Has(Box.Image, Color.White, 217, 200, 99))
+            Assert.False(Has(Box.Image, Color.Yellow, 217, 140, 130))
+            Assert.False(Has(Box.Image, Color.White, 217, 285, 14))
         End Using
     End Sub
 
