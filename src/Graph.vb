@@ -257,8 +257,9 @@ Public Class Graph
             End If
             If Value < MinValue Then
                 MinValue = Value - 1
-                ' A minimum below 1 is clamped to 0, so MinValue is always either 0 or at least 1.
-                If MinValue < 1 Then MinValue = 0
+                ' A minimum below 1 is clamped to 0 unless the value is negative, so MinValue is
+                ' 0, at least 1, or below a negative value.
+                If MinValue < 1 AndAlso Value >= 0 Then MinValue = 0
             End If
             Array.Resize(GraphValues, GraphValues.Length + 1)
             GraphValues(GraphValues.Length - 1) = Value
@@ -270,7 +271,7 @@ Public Class Graph
             ' No redraw happens until a second value arrives.
             MaxValue = Value + 1
             MinValue = Value - 1
-            If MinValue < 1 Then MinValue = 0
+            If MinValue < 1 AndAlso Value >= 0 Then MinValue = 0
             Array.Resize(GraphValues, GraphValues.Length + 1)
             GraphValues(GraphValues.Length - 1) = Value
             Array.Resize(TimeValues, TimeValues.Length + 1)

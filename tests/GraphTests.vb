@@ -68,11 +68,17 @@ Public Class GraphTests
     End Sub
 
     <Fact>
-    Sub TheFirstValueDrawsNothing()
+    Sub TheFirstValueSetsTheRangeAndDrawsNothing()
         Dim Chart As New GraphicsTable.Graph With {.Size = New Size(400, 300)}
         Dim Box As PictureBox = Chart.Controls(0)
         Chart.AddValue(20)
         Assert.False(Has(Box.Image, Color.White, 100, 285, 10))
+        ' A negative first value keeps its range of -2 .. 0: -1 stands halfway up.
+        Chart = New GraphicsTable.Graph With {.Size = New Size(400, 300)}
+        Box = Chart.Controls(0)
+        Chart.AddValue(-1)
+        Chart.AddValue(-1)
+        Assert.True(Has(Box.Image, Color.Yellow, 46, 140))
     End Sub
 
     <Fact>
@@ -88,6 +94,9 @@ Public Class GraphTests
         ' The range is 0 .. 21, not -0.5 .. 21: 0.5 stands 6 px above the frame's bottom, not 12.
         Assert.True(Has(Box.Image, Color.Yellow, 56, 264))
         Assert.False(Has(Box.Image, Color.Yellow, 56, 258))
+        ' A negative value is not clamped: the range is -10 .. 21, and -9 stands 8 px above the frame's bottom.
+        Chart.AddValue(-9)
+        Assert.True(Has(Box.Image, Color.Yellow, 60, 262))
     End Sub
 
     <Fact>
