@@ -61,6 +61,7 @@ Public Class Graph
         bmp = New Bitmap(pbox.Width, pbox.Height)
         ' The grid goes into BackgroundImage and the curve and text into Image, which is drawn
         ' over it. This lets Redraw repaint just the report for each new value.
+        If pbox.BackgroundImage IsNot Nothing Then pbox.BackgroundImage.Dispose()
         pbox.BackgroundImage = bmp
         g = Graphics.FromImage(bmp)
         GraphMesh = g
@@ -69,6 +70,7 @@ Public Class Graph
         Dim bmp As Bitmap
         Dim g As Graphics
         bmp = New Bitmap(pbox.Width, pbox.Height)
+        If pbox.Image IsNot Nothing Then pbox.Image.Dispose()
         pbox.Image = bmp
         g = Graphics.FromImage(bmp)
         GraphReport = g
@@ -109,6 +111,7 @@ Public Class Graph
             SY = uTitle & "  T = " & GraphValues(GraphValues.Length - 1).ToString("0.00") & Unit & "    dt = " & DeltaTime.Hours.ToString("00") & ":" & DeltaTime.Minutes.ToString("00") & ":" & DeltaTime.Seconds.ToString("00")
             g.DrawPath(TextPen, TextPathX(SY))
         End If
+        g.Dispose()
     End Sub
 
     Private Sub GenerateMesh()
@@ -121,6 +124,7 @@ Public Class Graph
             .DrawPath(GridsPen, VerticalGridsPath)
             .DrawPath(FramePen, FramePath)
         End With
+        g.Dispose()
         g = Nothing
     End Sub
     Private Function HorizontalGridsPath() As GraphicsPath
