@@ -129,12 +129,12 @@ Public Class Graph
     End Sub
     Private Function HorizontalGridsPath() As GraphicsPath
         Dim mPath As New GraphicsPath
-        Dim WidthStep As Integer
+        Dim HeightStep As Integer
         Dim gFrame As Rectangle
         gFrame = GraphFrame()
-        WidthStep = gFrame.Height / VerticalMeshResolution
+        HeightStep = gFrame.Height / VerticalMeshResolution
         For i As Integer = 1 To VerticalMeshResolution - 1
-            mPath.AddLine(GraphPoint(0, (i * WidthStep)), GraphPoint(gFrame.Width, i * WidthStep))
+            mPath.AddLine(GraphPoint(0, (i * HeightStep)), GraphPoint(gFrame.Width, i * HeightStep))
             ' Each grid line closes its own figure, so that consecutive lines are not joined into
             ' one polyline.
             mPath.CloseFigure()
@@ -143,12 +143,12 @@ Public Class Graph
     End Function
     Private Function VerticalGridsPath() As GraphicsPath
         Dim mPath As New Drawing2D.GraphicsPath
-        Dim HeightStep As Integer
+        Dim WidthStep As Integer
         Dim gFrame As Rectangle
         gFrame = GraphFrame()
-        HeightStep = gFrame.Width / HorizontalMeshResolution
+        WidthStep = gFrame.Width / HorizontalMeshResolution
         For i As Integer = 1 To HorizontalMeshResolution - 1
-            mPath.AddLine(GraphPoint(i * HeightStep, 0), GraphPoint(i * HeightStep, gFrame.Height))
+            mPath.AddLine(GraphPoint(i * WidthStep, 0), GraphPoint(i * WidthStep, gFrame.Height))
             mPath.CloseFigure()
         Next
         VerticalGridsPath = mPath
