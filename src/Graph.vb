@@ -283,7 +283,7 @@ Public Class Graph
         End If
     End Sub
 
-    Private Sub Table_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
+    Private Sub Graph_Load(sender As System.Object, e As System.EventArgs) Handles MyBase.Load
         RedrawAll()
     End Sub
 
