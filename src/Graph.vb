@@ -168,7 +168,6 @@ Public Class Graph
         ' steps of 0.2, labelled 19.5 through 21.5.
         ValueStep = (MaxValue - MinValue) / VerticalMeshResolution
         Dim ValueText As Double
-        iP = New PointF
         For i As Integer = 0 To VerticalMeshResolution
             ' The x offset cancels MarginLeft, which puts each label 5 px from the control's left
             ' edge. Raising it by half the font size centres the text on its grid line.
@@ -187,8 +186,6 @@ Public Class Graph
     Private Function CurvePath() As Drawing2D.GraphicsPath
         Dim mPath As New Drawing2D.GraphicsPath
         Dim gP, gP2 As New PointF
-        gP = New PointF(0, 0)
-        gP2 = New PointF(0, 0)
         Dim ValueStep As Double
         Dim PixelStep As Double
         Dim WidthStep As Integer
